@@ -33,5 +33,10 @@ Namespace Cylaza.Mediware.CAS.Domain
                             hoCode, all, pending, If(keyword, ""))
         End Function
 
+        ' Marks the head office's category with the account, as of today.
+        Public Sub SaveProcedureCategoryMapping(ByVal hoCode As String, ByVal pcCode As String, ByVal accountCode As Integer)
+            GetTable("UPDATE procedure_category SET nacc_code = @p2, marked_date = CURRENT_DATE WHERE ho_code = @p0 AND pc_code = @p1", hoCode, pcCode, accountCode)
+        End Sub
+
     End Class
 End Namespace

@@ -74,9 +74,29 @@ Partial Class FA_ProcedureCategoryMarking
     End Sub
 
     Protected Sub btSave_Click(sender As Object, e As EventArgs) Handles btSave.ServerClick
-
-
-
+        Try
+            ' Only the rows whose account was chosen are kept: SelectAccount fills their hidden
+            ' account code.
+            Dim _saved As Integer = 0
+            For Each _row As GridViewRow In grdMarking.Rows
+                Dim _accountCode As String = CType(_row.FindControl("hdnAccountCode"), HtmlInputHidden).Value
+                If _accountCode <> "" Then
+                    _FAInterfaceBLL.SaveProcedureCategoryMapping(Session("HoCode"), grdMarking.DataKeys(_row.RowIndex).Value, _accountCode)
+                    _saved += 1
+                End If
+            Next
+            FillMarkedStatus()
+            FillRepeaterByStatus(txtSearch.Value)
+            If _saved = 0 Then
+                _genFun.RunScript(Me, "ShowError('Warning','Choose an account to save');", False)
+            Else
+                _genFun.RunScript(Me, "ShowError('Success','Marking saved');", False)
+            End If
+        Catch ex As Exception
+            Dim _genFun As New GenFunction
+            _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btSave_Click:" & ex.Message, Nothing, "", "")
+            _genFun.RunScript(Me, "ShowError('Error','Marking not saved');", False)
+        End Try
     End Sub
 
     Protected Sub grdMarking_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles grdMarking.PageIndexChanging

@@ -90,4 +90,29 @@ Public Class PageTests
         Assert.Contains("<span style='color:red'>pharm</span>acy Sales", found)
         Assert.DoesNotContain("Radiology", found)
     End Sub
+
+    <Fact>
+    Public Sub Save_MarksTheChosenAccount()
+        Dim b As New Browser("HO03")
+        b.PostBack("btnFillDataCaller")
+        Assert.Equal("1/1/2", b.Counts())
+        Dim hidden = Browser.Attr(Regex.Match(b.Html, "<input[^>]*hdnAccountCode[^>]*>").Value, "name")
+        b.PostBack("btSave", hidden, "4005")
+        Assert.Equal("0/2/2", b.Counts())
+        Assert.Contains("ShowError('Success','Marking saved')", b.Html)
+        b.PostBack("btnMarked")
+        Assert.Matches("<td>PC01</td><td>Consultation</td><td>4005</td><td><input[^>]*value=""Consultation Fees"".*?</td><td>" & Date.Today.ToString("dd/MM/yyyy") & "</td>", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Save_WithNothingChosen_ChangesNothing()
+        Dim b As New Browser("HO03")
+        b.PostBack("btnFillDataCaller")
+        b.PostBack("btnTotal")
+        Dim counts = b.Counts(), grid = Regex.Match(b.Html, "<table.*</table>", RegexOptions.Singleline).Value
+        b.PostBack("btSave")
+        Assert.Equal(counts, b.Counts())
+        Assert.Equal(grid, Regex.Match(b.Html, "<table.*</table>", RegexOptions.Singleline).Value)
+        Assert.Contains("ShowError('Warning','Choose an account to save')", b.Html)
+    End Sub
 End Class
