@@ -12,6 +12,8 @@ if ! dpkg -s $PACKAGES >/dev/null 2>&1; then
     DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $PACKAGES >/dev/null
 fi
 
+# A server that was killed leaves its socket's lock file behind, which stops the next start.
+pg_isready -q || rm -f /var/run/postgresql/.s.PGSQL.*.lock
 service postgresql start >/dev/null
 su postgres -c "psql -q -o /dev/null" <<'SQL'
 SET client_min_messages = warning;
