@@ -247,12 +247,12 @@ Partial Class FA_ProcedureCategoryMarking
         Dim _sb As New StringBuilder
         Dim _last As Integer = 0
         ' Escaping the filter makes characters such as "." or "(" match literally. Matching
-        ' ignores case, but each hit is written as the filter text, so "Cardiology" with filter
-        ' "card" renders as "<span>card</span>iology". An empty filter matches at every position
+        ' ignores case, and each hit is written as the matched text, so "Cardiology" with filter
+        ' "card" renders as "<span>Card</span>iology". An empty filter matches at every position
         ' and adds an empty span around each character.
         For Each _m As Match In Regex.Matches(text, Regex.Escape(filter), RegexOptions.IgnoreCase)
             _sb.Append(System.Web.HttpUtility.HtmlEncode(text.Substring(_last, _m.Index - _last)))
-            _sb.Append(openTag).Append(System.Web.HttpUtility.HtmlEncode(filter)).Append("</span>")
+            _sb.Append(openTag).Append(System.Web.HttpUtility.HtmlEncode(_m.Value)).Append("</span>")
             _last = _m.Index + _m.Length
         Next
         _sb.Append(System.Web.HttpUtility.HtmlEncode(text.Substring(_last)))

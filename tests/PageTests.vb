@@ -20,7 +20,7 @@ Public Class PageTests
     Public Sub FindBillCounter_HighlightsMatches_AndReportsErrors()
         Dim b As New Browser("HO01")
         Dim found = b.LoadAjax(Filter("Counter", "CASUALTY", "txtSel"))
-        Assert.Contains("SelectBillCounter('Casualty Counter','BC02', 'OU01', 'txtSel');""><span>CASUALTY</span> Counter</a>", found)
+        Assert.Contains("SelectBillCounter('Casualty Counter','BC02', 'OU01', 'txtSel');""><span>Casualty</span> Counter</a>", found)
         Assert.DoesNotContain("Main OP", found)
         Assert.Contains("No Data Found", b.LoadAjax(Filter("Counter", "zzz", "txtSel")))
         Assert.Equal("Error Happens", b.LoadAjax("{""paramData"":{""Type"":""Counter""}}"))
@@ -87,7 +87,7 @@ Public Class PageTests
         Dim box = Browser.Attr(Regex.Match(b.Html, "<input[^>]*txtAccount[^>]*>").Value, "id")
         Dim found = b.LoadAjax(Filter("Account", "pharm", box))
         Assert.Contains("SelectAccount('Pharmacy Sales',4004,'" & box & "');"">", found)
-        Assert.Contains("<span style='color:red'>pharm</span>acy Sales", found)
+        Assert.Contains("<span style='color:red'>Pharm</span>acy Sales", found)
         Assert.DoesNotContain("Radiology", found)
     End Sub
 
