@@ -25,7 +25,6 @@ Partial Class FA_ProcedureCategoryMarking
 
             End If
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: Page_Load:" & ex.Message, Nothing, "", "")
         End Try
 
@@ -42,7 +41,6 @@ Partial Class FA_ProcedureCategoryMarking
             hdnAttrId.Value = "btnMarkPending"
             txtSearch.Value = Nothing
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btnMarkPending_ServerClick:" & ex.Message, Nothing, "", "")
         End Try
     End Sub
@@ -55,7 +53,6 @@ Partial Class FA_ProcedureCategoryMarking
             hdnAttrId.Value = "btnMarked"
             txtSearch.Value = Nothing
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btnMarked_ServerClick:" & ex.Message, Nothing, "", "")
         End Try
     End Sub
@@ -68,7 +65,6 @@ Partial Class FA_ProcedureCategoryMarking
             hdnAttrId.Value = "btnTotal"
             txtSearch.Value = Nothing
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btnTotal_ServerClick:" & ex.Message, Nothing, "", "")
         End Try
     End Sub
@@ -93,7 +89,6 @@ Partial Class FA_ProcedureCategoryMarking
                 _genFun.RunScript(Me, "ShowError('Success','Marking saved');", False)
             End If
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btSave_Click:" & ex.Message, Nothing, "", "")
             _genFun.RunScript(Me, "ShowError('Error','Marking not saved');", False)
         End Try
@@ -106,7 +101,6 @@ Partial Class FA_ProcedureCategoryMarking
             grdMarking.PageIndex = e.NewPageIndex
             FillRepeaterByStatus(txtSearch.Value)
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: grdMarking_PageIndexChanging:" & ex.Message, Nothing, "", "")
         End Try
     End Sub
@@ -115,7 +109,6 @@ Partial Class FA_ProcedureCategoryMarking
         Try
             FillRepeaterByStatus(txtSearch.Value)
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btnView_ServerClick:" & ex.Message, Nothing, "", "")
         End Try
     End Sub
@@ -128,7 +121,6 @@ Partial Class FA_ProcedureCategoryMarking
             grdMarking.PageIndex = 0
             FillRepeaterByStatus(txtSearch.Value)
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btnClear_ServerClick:" & ex.Message, Nothing, "", "")
         End Try
     End Sub
@@ -154,7 +146,6 @@ Partial Class FA_ProcedureCategoryMarking
                 _genFun.RunScript(Me, "SetVisibility('A');", True)
             End If
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("FA_ProcedureCategoryMarking: btnFillDataCaller_ServerClick:" & ex.Message, Nothing, "", "")
         End Try
     End Sub
@@ -226,8 +217,7 @@ Partial Class FA_ProcedureCategoryMarking
             Return _html.ToString()
 
         Catch ex As Exception
-            Dim _errGenFun As New GenFunction
-            _errGenFun.AddToLogFile("Failed to LoadAjax :" + ex.Message, Nothing, "", "")
+            _genFun.AddToLogFile("Failed to LoadAjax :" + ex.Message, Nothing, "", "")
 
             Return "Error Happens"
         End Try
@@ -279,7 +269,6 @@ Partial Class FA_ProcedureCategoryMarking
             End If
 
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
 
@@ -291,7 +280,6 @@ Partial Class FA_ProcedureCategoryMarking
             Dim _dtMapping As New DataTable
             Dim _dtMappingMarked As New DataTable
             Dim _dtMappingTotal As New DataTable
-            Dim _genFun As New GenFunction
             ' True with "" gives the pending list, False gives the marked list, and False with
             ' "ALL" gives the total. FillRepeater uses the same arguments for the three lists.
             _dtMapping = _FAInterfaceBLL.GetProcedureCategoryMapping(Session("HoCode"), True, "", "")
@@ -309,7 +297,6 @@ Partial Class FA_ProcedureCategoryMarking
             End If
 
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
 
@@ -319,9 +306,8 @@ Partial Class FA_ProcedureCategoryMarking
         If IsDBNull(ObjDate) Then
             Return System.String.Empty
         Else
-            Dim _objGenFunc As New GenFunction
             ' Non-null values are shown as dd/MM/yyyy.
-            Return _objGenFunc.GetDateString(CDate(ObjDate), "dd/MM/yyyy")
+            Return _genFun.GetDateString(CDate(ObjDate), "dd/MM/yyyy")
         End If
     End Function
 
@@ -347,7 +333,6 @@ Partial Class FA_ProcedureCategoryMarking
 
 
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
