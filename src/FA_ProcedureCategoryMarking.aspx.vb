@@ -154,7 +154,7 @@ Partial Class FA_ProcedureCategoryMarking
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
 
         Dim _FAInterfaceBLL As New FAInterfaceBLL
-        Dim _DataTable As New DataTable
+        Dim _DataTable As DataTable
         Dim _html As New StringBuilder
         Dim _genFun As New GenFunction
         _html.Append("")
@@ -251,8 +251,7 @@ Partial Class FA_ProcedureCategoryMarking
 
     Public Sub FillRepeater(ByVal typ As Boolean, Optional ByVal all As String = "", Optional ByVal strKeywd As String = Nothing)
         Try
-            Dim _datatable As New DataTable
-            _datatable = _FAInterfaceBLL.GetProcedureCategoryMapping(Session("HoCode"), typ, all, strKeywd)
+            Dim _datatable As DataTable = _FAInterfaceBLL.GetProcedureCategoryMapping(Session("HoCode"), typ, all, strKeywd)
 
             If _datatable.Rows.Count > 0 And Not IsNothing(_datatable) Then
 
@@ -277,9 +276,9 @@ Partial Class FA_ProcedureCategoryMarking
     Public Sub FillMarkedStatus()
 
         Try
-            Dim _dtMapping As New DataTable
-            Dim _dtMappingMarked As New DataTable
-            Dim _dtMappingTotal As New DataTable
+            Dim _dtMapping As DataTable
+            Dim _dtMappingMarked As DataTable
+            Dim _dtMappingTotal As DataTable
             ' True with "" gives the pending list, False gives the marked list, and False with
             ' "ALL" gives the total. FillRepeater uses the same arguments for the three lists.
             _dtMapping = _FAInterfaceBLL.GetProcedureCategoryMapping(Session("HoCode"), True, "", "")
