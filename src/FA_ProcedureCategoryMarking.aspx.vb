@@ -157,7 +157,6 @@ Partial Class FA_ProcedureCategoryMarking
         Dim _DataTable As DataTable
         Dim _html As New StringBuilder
         Dim _genFun As New GenFunction
-        _html.Append("")
         Try
             ' A missing session returns a one-item list instead of results, so the dropdown still
             ' renders. Session("UserCode") being Nothing gives Len 0.
@@ -181,7 +180,7 @@ Partial Class FA_ProcedureCategoryMarking
                     For Each _dRow As DataRow In _DataTable.Rows
                         ' NACC_CODE is written without quotes, so SelectAccount receives it as a
                         ' number literal.
-                        _html.AppendLine("<li><a href=""javascript:SelectAccount('" & ScriptArg(_dRow("CACC_DESC").ToString()) & "'," & _dRow("NACC_CODE") & ",'" & ScriptArg(paramData("CtrlId")) & "');"">" & HighlightText(_dRow("CACC_DESC").ToString(), paramData("sFilter").ToString(), "<span style='color:red'>") & "</a></li>")
+                        _html.AppendLine("<li><a href=""javascript:SelectAccount('" & ScriptArg(_dRow("CACC_DESC").ToString()) & "'," & _dRow("NACC_CODE") & ",'" & ScriptArg(paramData("CtrlId")) & "');"">" & HighlightText(_dRow("CACC_DESC").ToString(), paramData("sFilter"), "<span style='color:red'>") & "</a></li>")
                     Next
 
                     If _DataTable.Rows.Count > 0 Then
@@ -200,7 +199,7 @@ Partial Class FA_ProcedureCategoryMarking
                         _html.AppendLine("<Ul class='ulProc'>")
                     End If
                     For Each _dRow As DataRow In _DataTable.Rows
-                        _html.AppendLine("<li class='liProc'><a href=""javascript:SelectBillCounter('" & ScriptArg(_dRow("BCC_DESC").ToString()) & "','" & ScriptArg(_dRow("BC_CODE").ToString()) & "', '" & ScriptArg(_dRow("OU_CODE").ToString()) & "', '" & ScriptArg(paramData("CtrlId")) & "');"">" & HighlightText(_dRow("BCC_DESC").ToString(), paramData("sFilter").ToString(), "<span>") & "</a></li>")
+                        _html.AppendLine("<li class='liProc'><a href=""javascript:SelectBillCounter('" & ScriptArg(_dRow("BCC_DESC").ToString()) & "','" & ScriptArg(_dRow("BC_CODE").ToString()) & "', '" & ScriptArg(_dRow("OU_CODE").ToString()) & "', '" & ScriptArg(paramData("CtrlId")) & "');"">" & HighlightText(_dRow("BCC_DESC").ToString(), paramData("sFilter"), "<span>") & "</a></li>")
                     Next
 
                     If _DataTable.Rows.Count > 0 Then
